@@ -47,7 +47,7 @@ Public Class VistaButton
         Me.Font = SystemFonts.IconTitleFont
         Try
             Me.BackColor = Parent.BackColor
-            If Parent.GetType Is GetType(VistaPanel) Then Me.BackColor = VistaColors.PanelBackColor
+            If Parent.GetType Is GetType(VistaGradientPanel) Then Me.BackColor = VistaColors.PanelBackColor
         Catch ex As Exception
 
         End Try

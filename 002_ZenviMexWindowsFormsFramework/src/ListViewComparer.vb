@@ -5,7 +5,7 @@ Imports System.Windows.Forms
 ''' Sorts ListView items by the text of one column. An item without that subitem sorts as an empty
 ''' string.
 ''' </summary>
-Friend Class ListViewComparer
+Public Class ListViewComparer
     Implements IComparer
 
     Private m_ColumnNumber As Integer
