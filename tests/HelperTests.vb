@@ -12,6 +12,13 @@ Public Class FilenameExtractTests
         Return New FilenameExtract(fileName, useDiscNo)
     End Function
 
+    ''' <summary>
+    ''' Disc number, artist, title and length, joined by bars.
+    ''' </summary>
+    Private Shared Function Fields(ByVal parsed As FilenameExtract) As String
+        Return String.Join("|", parsed.DiscNo, parsed.Artist, parsed.Title, parsed.FileLength)
+    End Function
+
     Public Sub Dispose() Implements IDisposable.Dispose
         Directory.Delete(folder, True)
     End Sub
@@ -19,32 +26,20 @@ Public Class FilenameExtractTests
     <Fact>
     Public Sub SplitsDiscArtistAndTitleWithAndWithoutDiscNumbers()
         Dim withDisc As FilenameExtract = Extract("abc123_-_the_band - a_song.mp3", True)
-        Assert.Equal("ABC123", withDisc.DiscNo)
-        Assert.Equal("The Band", withDisc.Artist)
-        Assert.Equal("A Song", withDisc.Title)
-        Assert.Equal(5L, withDisc.FileLength)
+        Assert.Equal("ABC123|The Band|A Song|5", Fields(withDisc))
         Assert.Equal("abc123_-_the_band - a_song.mp3", withDisc.Filename)
-
-        Dim withoutDisc As FilenameExtract = Extract("the_band - a_song.mp3", False)
-        Assert.Equal("", withoutDisc.DiscNo)
-        Assert.Equal("The Band", withoutDisc.Artist)
-        Assert.Equal("A Song", withoutDisc.Title)
+        Assert.Equal("|The Band|A Song|5", Fields(Extract("the_band - a_song.mp3", False)))
     End Sub
 
     <Fact>
     Public Sub CapitalisesTheLetterAfterMc()
-        Dim parsed As FilenameExtract = Extract("the mcbrides - old mcdonald.mp3", False)
-        Assert.Equal("The McBrides", parsed.Artist)
-        Assert.Equal("Old McDonald", parsed.Title)
+        Assert.Equal("|The McBrides|Old McDonald|5", Fields(Extract("the mcbrides - old mcdonald.mp3", False)))
     End Sub
 
     <Fact>
     Public Sub ADiscPrefixShorterThanSixClearsTheParsedFields()
         Dim parsed As FilenameExtract = Extract("ab12 - the band - a song.mp3", True)
-        Assert.Equal("", parsed.DiscNo)
-        Assert.Equal("", parsed.Artist)
-        Assert.Equal("", parsed.Title)
-        Assert.Equal(0L, parsed.FileLength)
+        Assert.Equal("|||0", Fields(parsed))
         Assert.Equal("ab12 - the band - a song.mp3", parsed.Filename)
     End Sub
 
