@@ -29,6 +29,14 @@ Public Class FilenameExtractTests
         Assert.Equal("ABC123|The Band|A Song|5", Fields(withDisc))
         Assert.Equal("abc123_-_the_band - a_song.mp3", withDisc.Filename)
         Assert.Equal("|The Band|A Song|5", Fields(Extract("the_band - a_song.mp3", False)))
+        ' A bare file name is read from the current folder.
+        Dim current As String = Environment.CurrentDirectory
+        Environment.CurrentDirectory = folder
+        Try
+            Assert.Equal("|The Band|A Song|5", Fields(New FilenameExtract("the_band - a_song.mp3", False)))
+        Finally
+            Environment.CurrentDirectory = current
+        End Try
     End Sub
 
     <Fact>
@@ -71,6 +79,7 @@ Public Class ListViewComparerTests
         Dim ascending As New ListViewComparer(0, SortOrder.Ascending)
         Dim descending As New ListViewComparer(0, SortOrder.Descending)
         Assert.True(ascending.Compare(Row("9"), Row("10")) < 0)
+        Assert.True(ascending.Compare(Row((1200).ToString("N0")), Row("900")) > 0)
         Assert.True(ascending.Compare(Row("2024-01-02"), Row("2023-12-31")) > 0)
         Assert.True(ascending.Compare(Row("apple"), Row("banana")) < 0)
         ' A number against text compares as text.
@@ -138,7 +147,7 @@ Public Class XmlTests
         Dim fileName As String = Path.GetTempFileName()
         Try
             Dim settings As New Forms.FormSettings() With {.Size = New Size(3, 4), .Position = New Point(5, 6), .WindowState = FormWindowState.Maximized}
-            WindowsForms.Framework.XmlSerializer.Serialize(fileName, GetType(Forms.FormSettings), settings)
+            Assert.True(WindowsForms.Framework.XmlSerializer.Serialize(fileName, GetType(Forms.FormSettings), settings))
             Dim read As Forms.FormSettings = WindowsForms.Framework.XmlSerializer.Deserialize(fileName, GetType(Forms.FormSettings))
             Assert.Equal(New Size(3, 4), read.Size)
             Assert.Equal(New Point(5, 6), read.Position)

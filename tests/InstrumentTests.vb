@@ -118,6 +118,15 @@ Public Class InstrumentPaintTests
             Assert.NotEqual(Color.Green.ToArgb(), PixelAt(knob, 0, 64, 40).ToArgb())
             Assert.True(IsRed(PixelAt(meter, 50, 84, 60)))
             Assert.False(IsRed(PixelAt(meter, 0, 84, 60)))
+            ' Zero tick and number frequencies draw no ticks or numbers instead of hanging or throwing.
+            meter.NumberFrequency = 0
+            For Each c As Object In New Object() {dial, knob, meter}
+                c.SmallTickFrequency = 0
+                Assert.True(Threading.Tasks.Task.Run(Sub() Paint(c).Dispose()).Wait(5000), c.GetType().Name)
+                c.SmallTickFrequency = 1
+                c.LargeTickFrequency = 0
+                Paint(c).Dispose()
+            Next
         End Using
     End Sub
 

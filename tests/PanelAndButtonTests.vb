@@ -54,6 +54,8 @@ Public Class ChevronButtonTests
         Using chevron As New ChevronButton()
             Dim changes As Integer = 0
             AddHandler chevron.ExpandedChanged, Sub() changes += 1
+            chevron.TextCollapsed = "More"
+            Assert.Equal("More", chevron.Text)
             chevron.TextExpanded = "Less"
             chevron.Expanded = True
             Assert.Equal("Less", chevron.Text)
@@ -98,6 +100,7 @@ Public Class VistaButtonTests
                     Assert.False(looks(i).SequenceEqual(looks(j)), i & " and " & j)
                 Next
             Next
+            Assert.True(RepaintsTheSame(button, New Rectangle(0, 0, 20, button.Height)))
         End Using
     End Sub
 End Class
@@ -158,11 +161,11 @@ Public Class VistaGradientPanelTests
             Send(panel, "OnMouseClick", MouseAt(10, 10))
             Assert.Equal(0, imageClicks)
             panel.Image = New Bitmap(16, 16)
-            For Each p As Point In New Point() {New Point(4, 4), New Point(20, 20), New Point(21, 10), New Point(10, 3)}
+            For Each p As Point In New Point() {New Point(4, 4), New Point(19, 19), New Point(20, 10), New Point(10, 20), New Point(10, 3)}
                 Send(panel, "OnMouseClick", MouseAt(p.X, p.Y))
             Next
             Assert.Equal(2, imageClicks)
-            Assert.Equal(5, clicks)
+            Assert.Equal(6, clicks)
         End Using
     End Sub
 End Class
@@ -185,6 +188,7 @@ Public Class LabelTests
                 Assert.Equal(line, bmp.GetPixel(190, middle).ToArgb())
                 Assert.DoesNotContain(Enumerable.Range(0, 20), Function(x) bmp.GetPixel(x, middle).ToArgb() = line)
             End Using
+            Assert.True(RepaintsTheSame(header, New Rectangle(150, 0, 50, header.Height)))
         End Using
     End Sub
 End Class

@@ -18,6 +18,22 @@ Module TestHelpers
         Return bmp
     End Function
 
+    ''' <summary>
+    ''' Paints only clip of c, as Windows Forms does when part of a control is uncovered, and
+    ''' tells whether every pixel in clip matches a paint of the whole control.
+    ''' </summary>
+    Public Function RepaintsTheSame(ByVal c As Control, ByVal clip As Rectangle) As Boolean
+        Using whole As Bitmap = Paint(c), part As New Bitmap(c.Width, c.Height)
+            Using g As Graphics = Graphics.FromImage(part), e As New PaintEventArgs(g, clip)
+                g.SetClip(clip)
+                Send(c, "OnPaintBackground", e)
+                Send(c, "OnPaint", e)
+            End Using
+            Return Enumerable.Range(clip.X, clip.Width).All(Function(x) Enumerable.Range(clip.Y, clip.Height).All( _
+                Function(y) whole.GetPixel(x, y) = part.GetPixel(x, y)))
+        End Using
+    End Function
+
     Public Function MouseAt(ByVal x As Integer, ByVal y As Integer) As MouseEventArgs
         Return New MouseEventArgs(MouseButtons.Left, 1, x, y, 0)
     End Function

@@ -39,8 +39,8 @@ Public Class ChevronButton
             Me.Image = IIf(_expanded, My.Resources.ChevronLess, My.Resources.ChevronMore)
         End If
 
-        ' Text is rewritten on every call, so edits to TextExpanded or TextCollapsed show only
-        ' after the next state change.
+        ' Text is rewritten on every call, and the TextExpanded and TextCollapsed setters call
+        ' this too, so an edit to either shows at once.
         If _expanded Then
             Me.Text = Me.TextExpanded
         Else
@@ -124,6 +124,7 @@ Public Class ChevronButton
         End Get
         Set(ByVal Value As String)
             Me._TextExpanded = Value
+            SetImage()
         End Set
     End Property
 
@@ -139,6 +140,7 @@ Public Class ChevronButton
         End Get
         Set(ByVal Value As String)
             Me._TextCollapsed = Value
+            SetImage()
         End Set
     End Property
 

@@ -162,12 +162,12 @@ Public Class Dial
                 Dim y2 As Double
                 Dim valueAngle As Single
                 Dim angleToPaint As Single
-                If ShowTicks Then
+                ' A SmallTickFrequency below 1 draws no ticks, as the loop would never end.
+                If ShowTicks AndAlso SmallTickFrequency > 0 Then
                     ' draw ticks
                     curValue = Minimum
-                    ' Steps by SmallTickFrequency from Minimum, so that value must be positive or
-                    ' the loop never ends. Maximum gets a tick only when the range is a multiple
-                    ' of the step.
+                    ' Steps by SmallTickFrequency from Minimum. Maximum gets a tick only when the
+                    ' range is a multiple of the step.
                     Do While curValue <= Maximum
                         'calc rate
                         rate = CType(curValue - Minimum, Single) / CType(Maximum - Minimum, Single)
@@ -178,12 +178,11 @@ Public Class Dial
                         y = p.Y - (Cos(angleToPaint / 180.0F * PI) * smallR)
                         ' The Mod test below uses the value itself, not its offset from Minimum.
                         ' Minimum 1 with step 2 visits only odd values and never draws a large
-                        ' tick at frequency 10. A LargeTickFrequency of 0 throws
-                        ' DivideByZeroException.
+                        ' tick at frequency 10. A LargeTickFrequency of 0 draws no large ticks.
                         r1 = largeR
 
                         ' larger ticks
-                        If (curValue Mod LargeTickFrequency) = 0 Then
+                        If LargeTickFrequency <> 0 AndAlso (curValue Mod LargeTickFrequency) = 0 Then
                             r1 = largeNumberR
                             If ShowNumbers Then
                                 'paint number

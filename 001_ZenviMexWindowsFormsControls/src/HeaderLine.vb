@@ -21,10 +21,10 @@ Public Class HeaderLine
 
     Protected Overrides Sub OnPaint(ByVal e As PaintEventArgs)
         If Not Enabled Then
-            TextRenderer.DrawText(e.Graphics, Text, Font, e.ClipRectangle, ButtonForeColor( _
+            TextRenderer.DrawText(e.Graphics, Text, Font, ClientRectangle, ButtonForeColor( _
                                   VisualStyles.PushButtonState.Disabled), TextFormatFlags.VerticalCenter)
         Else
-            TextRenderer.DrawText(e.Graphics, Text, Font, e.ClipRectangle, ButtonForeColor( _
+            TextRenderer.DrawText(e.Graphics, Text, Font, ClientRectangle, ButtonForeColor( _
                                   VisualStyles.PushButtonState.Default), TextFormatFlags.VerticalCenter)
         End If
 
@@ -37,8 +37,8 @@ Public Class HeaderLine
         Dim gradPen As New Pen(LineColor, 1)
         Try
             Dim left As Integer = CInt(renderedTextSize.Width + 3)
-            e.Graphics.DrawLine(gradPen, left, CInt(e.ClipRectangle.Height / 2), _
-            e.ClipRectangle.Width, CInt(e.ClipRectangle.Height / 2))
+            e.Graphics.DrawLine(gradPen, left, CInt(ClientRectangle.Height / 2), _
+            ClientRectangle.Width, CInt(ClientRectangle.Height / 2))
         Finally
             If gradPen IsNot Nothing Then CType(gradPen, IDisposable).Dispose()
         End Try

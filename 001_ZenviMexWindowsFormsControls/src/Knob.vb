@@ -89,9 +89,14 @@ Public Class Knob
             Dim format As New StringFormat
             format.Alignment = StringAlignment.Center
             format.LineAlignment = StringAlignment.Center
-            g.DrawString(Me.FormatValue(Me.Value), Me.Font, New SolidBrush(Me.ForeColor), CType(DialRectangle, RectangleF), format)
+            Using valueBrush As New SolidBrush(Me.ForeColor)
+                g.DrawString(Me.FormatValue(Me.Value), Me.Font, valueBrush, CType(DialRectangle, RectangleF), format)
+            End Using
+            format.Dispose()
         End If
         g.EndContainer(ct)
+        brush.Dispose()
+        gPath.Dispose()
     End Sub
 
     Private Sub DrawPointer(ByVal g As Graphics, ByVal p As Point, ByVal angle As Single)
@@ -113,6 +118,7 @@ Public Class Knob
             brush = New SolidBrush(Me.InactiveLedColor)
         End If
         g.FillEllipse(brush, rect)
+        brush.Dispose()
     End Sub
 
 #Region "properties"
@@ -288,9 +294,9 @@ Public Class Knob
         Dim valueAngle As Single
         Dim angle As Single
 
-        If Me.ShowTicks Then
+        ' A SmallTickFrequency below 1 draws no ticks, as this loop would never end.
+        If Me.ShowTicks AndAlso Me.SmallTickFrequency > 0 Then
             curValue = Me.Minimum
-            ' SmallTickFrequency must be positive or this loop never ends.
             Do While (curValue <= Me.Maximum)
                 rate = CType((CType((curValue - Me.Minimum), Single) / CType((Me.Maximum - Me.Minimum), Single)), Single)
                 'angulo
@@ -300,11 +306,10 @@ Public Class Knob
                 x1 = (centerPoint.X - (Sin((angle / 180) * PI) * rsmall))
                 y1 = (centerPoint.Y - (Cos((angle / 180) * PI) * rsmall))
                 ' The Mod test uses the value, not its offset from Minimum. Minimum 1 with step 2
-                ' never hits a multiple of 10, and a LargeTickFrequency of 0 throws
-                ' DivideByZeroException.
+                ' never hits a multiple of 10, and a LargeTickFrequency of 0 draws no large ticks.
                 tickRadius = rund
                 'when draw bigger ticks li estara ese valor
-                If ((curValue Mod Me.LargeTickFrequency) = 0) Then
+                If Me.LargeTickFrequency <> 0 AndAlso ((curValue Mod Me.LargeTickFrequency) = 0) Then
                     tickRadius = rindeed
                     If Me.ShowNumbers Then
                         'numberRadius es el radio que usare para pintar ese numero
@@ -334,6 +339,8 @@ Public Class Knob
         ' Text is centred horizontally, half a font height past the large-tick radius below the
         ' centre.
         g.DrawString(Me.Text, Me.Font, foreBrush, New Point((centerPoint.X - CInt(g.MeasureString(Me.Text, Me.Font).Width / 2)), CInt(centerPoint.Y + (rindeed + (Me.Font.Height / 2)))))
+        pen.Dispose()
+        foreBrush.Dispose()
 
     End Sub
 

@@ -312,6 +312,8 @@ Public Class LedSign
         textG.Dispose()
 
         textImage.Dispose()
+        lightBrush.Dispose()
+        darkBrush.Dispose()
 
     End Sub
 

@@ -453,6 +453,8 @@ Public Class LevelBar
                 End While
             End If
         End If
+        activeBrush.Dispose()
+        darkBrush.Dispose()
         g.Flush()
     End Sub
 

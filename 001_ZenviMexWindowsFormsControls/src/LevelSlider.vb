@@ -60,6 +60,7 @@ Public Class LevelSlider
         Dim dark As Pen = SystemPens.ControlDark
         Dim lightGray As Brush = New LinearGradientBrush(slider, Color.White, Color.Gray, LinearGradientMode.Horizontal)
         g.FillRectangle(lightGray, slider)
+        lightGray.Dispose()
         g.DrawLine(light, tl.X, tl.Y, tl.X, br.Y)
         g.DrawLine(light, tl.X, tl.Y, br.X, tl.Y)
         g.DrawLine(dark, tl.X, br.Y, br.X, br.Y)
@@ -78,6 +79,7 @@ Public Class LevelSlider
         ' The 3-pixel inset leaves a 4-pixel LED inside the 10-pixel knob.
         rect.Inflate(-3, -3)
         g.FillRectangle(hole, rect)
+        hole.Dispose()
     End Sub
 
 #End Region

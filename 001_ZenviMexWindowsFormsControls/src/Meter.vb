@@ -59,7 +59,9 @@ Public Class Meter
         Dim x As Double = CDbl(p.X - Math.Sin(a / 180.0F * Math.PI) * rad)
         Dim y As Double = CDbl(p.Y - Math.Cos(a / 180.0F * Math.PI) * rad)
         Dim p1 As Point = New Point(CInt(Math.Round(x)), CInt(Math.Round(y)))
-        g.DrawLine(New Pen(PointerColor), p, p1)
+        Using pen As New Pen(PointerColor)
+            g.DrawLine(pen, p, p1)
+        End Using
 
     End Sub
 #End Region
@@ -226,6 +228,7 @@ Public Class Meter
             'use gradient brush to draw background
             Dim gBrush As Drawing.Brush = New System.Drawing.Drawing2D.LinearGradientBrush(wr, GraphicsUtils.ScaleColor(BackColor, 0.5F), BackColor, Drawing2D.LinearGradientMode.Vertical)
             g.FillRectangle(gBrush, wr)
+            gBrush.Dispose()
         End If
 
         Dim b As Drawing.Brush = New SolidBrush(ForeColor)
@@ -259,9 +262,10 @@ Public Class Meter
 
         'draw scale
         Dim i As Integer
-        ' SmallTickFrequency must be positive: a step of zero never advances i, and a negative
-        ' step skips the loop.
+        ' A SmallTickFrequency below 1 draws no scale: a step of zero never advances i, so the
+        ' loop is left at once, and a negative step skips it.
         For i = Me.Minimum To Me.Maximum Step Me.SmallTickFrequency
+            If Me.SmallTickFrequency < 1 Then Exit For
             percentage = CSng(i - Me.Minimum) / (Me.Maximum - Me.Minimum)
             Dim fangle As Single = percentage * TotalAngle
             Dim a As Single = TotalAngle / 2.0F - fangle
@@ -270,10 +274,9 @@ Public Class Meter
             Dim r3 As Double = r1
             ' Long ticks fall on multiples of LargeTickFrequency counted from zero, not from
             ' Minimum. With Minimum 3 and step 5 no tick value is a multiple of 20, so none is
-            ' long. A zero frequency makes Mod throw DivideByZeroException, and so does a zero
-            ' NumberFrequency while ShowNumbers is on.
-            If (i Mod Me.LargeTickFrequency) = 0 Then r3 = r2
-            If Me.ShowNumbers AndAlso (i Mod Me.NumberFrequency) = 0 Then
+            ' long. A zero LargeTickFrequency or NumberFrequency draws no long ticks or numbers.
+            If Me.LargeTickFrequency <> 0 AndAlso (i Mod Me.LargeTickFrequency) = 0 Then r3 = r2
+            If Me.ShowNumbers AndAlso Me.NumberFrequency <> 0 AndAlso (i Mod Me.NumberFrequency) = 0 Then
                 'check if we are on the NumberFrequency tick
                 Dim r4 As Integer = r2 + Me.Font.Height
                 ' Numbers sit one font height beyond the long ticks and are centered on that
@@ -305,6 +308,9 @@ Public Class Meter
                 New Point(meterCenter.X - CInt(g.MeasureString(Me.Text, Me.Font).Width / 2.0F), _
                 CInt(meterCenter.Y + r2 + Me.Font.Height / 2)))
         Next
+        normalPen.Dispose()
+        dangerPen.Dispose()
+        b.Dispose()
 
         g.Flush()
 

@@ -331,5 +331,6 @@ Public Class ShapeEditor
         Dim path As GraphicsPath = ShapeGenerator.GenerateShape(shape, rect)
 
         e.Graphics.FillPath(Brushes.Yellow, path)
+        path.Dispose()
     End Sub
 End Class

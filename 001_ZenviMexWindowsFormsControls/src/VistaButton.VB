@@ -60,9 +60,9 @@ Public Class VistaButton
             .SmoothingMode = SmoothingMode.AntiAlias
             .InterpolationMode = InterpolationMode.Bicubic
             If Enabled = False Then
-                VistaColors.DrawButtonCustom(e.Graphics, e.ClipRectangle, Text, Font, Me._TextAlign, _focused, PushButtonState.Disabled, Nothing, Me)
+                VistaColors.DrawButtonCustom(e.Graphics, ClientRectangle, Text, Font, Me._TextAlign, _focused, PushButtonState.Disabled, Nothing, Me)
             Else
-                VistaColors.DrawButtonCustom(e.Graphics, e.ClipRectangle, Text, Font, Me._TextAlign, _focused, state, Nothing, Me)
+                VistaColors.DrawButtonCustom(e.Graphics, ClientRectangle, Text, Font, Me._TextAlign, _focused, state, Nothing, Me)
             End If
         End With
     End Sub

@@ -362,10 +362,9 @@ Partial Public Class VistaGradientPanel
             Exit Sub
         End If
 
-        ' Both bounds are inclusive, so the pixel just past the right or bottom edge still counts.
-        ' A 16 x 16 image at (4, 4) reacts for X and Y from 4 to 20.
-        If e.Location.X >= _ImageLocation.X And e.Location.X <= _ImageLocation.X + _Image.Width Then
-            If e.Location.Y >= _ImageLocation.Y And e.Location.Y <= _ImageLocation.Y + _Image.Height Then
+        ' A 16 x 16 image at (4, 4) reacts for X and Y from 4 to 19.
+        If e.Location.X >= _ImageLocation.X And e.Location.X < _ImageLocation.X + _Image.Width Then
+            If e.Location.Y >= _ImageLocation.Y And e.Location.Y < _ImageLocation.Y + _Image.Height Then
                 ' ImageClicked is raised before the base MouseClick handlers run.
                 RaiseEvent ImageClicked(Me, e)
             End If

@@ -66,8 +66,9 @@ Public Class FilenameExtract
     _FilePath = Io.Path.GetDirectoryName(sourceFile)
     _Filename = Io.Path.GetFileName(sourceFile)
     _FileDateTime = f.CreationTime
-    ' Removes the drive prefix, e.g. "C:\Music" becomes "\Music". UNC paths are left as they are.
-    If _FilePath.Substring(1, 1) = ":" Then _FilePath = _FilePath.Substring(2)
+    ' Removes the drive prefix, e.g. "C:\Music" becomes "\Music". UNC paths, and a folder name
+    ' shorter than two characters such as the empty one of a bare file name, are left as they are.
+    If _FilePath.Length > 1 AndAlso _FilePath.Substring(1, 1) = ":" Then _FilePath = _FilePath.Substring(2)
         
         ' If the name contains no space, disc number, artist and title stay empty, while length,
         ' path and date are still filled in.

@@ -37,11 +37,13 @@ Public Class ListViewComparer
         End If
 
         ' Numeric comparison is used only when both cells are numeric, so "10" sorts after "9".
+        ' Numbers are read in the current culture, as IsNumeric reads them, so "1,200" is 1200 in
+        ' English.
         ' Otherwise dates are compared if both cells are dates, and anything else uses a
         ' culture-sensitive string comparison. Descending order swaps the operands.
         If m_SortOrder = SortOrder.Ascending Then
             If IsNumeric(string_x) And IsNumeric(string_y) Then
-                Return Val(string_x).CompareTo(Val(string_y))
+                Return CDbl(string_x).CompareTo(CDbl(string_y))
             ElseIf IsDate(string_x) And IsDate(string_y) Then
                 Return Date.Compare(Date.Parse(string_x), Date.Parse(string_y))
             Else
@@ -49,7 +51,7 @@ Public Class ListViewComparer
             End If
         Else
             If IsNumeric(string_x) And IsNumeric(string_y) Then
-                Return Val(string_y).CompareTo(Val(string_x))
+                Return CDbl(string_y).CompareTo(CDbl(string_x))
             ElseIf IsDate(string_x) And IsDate(string_y) Then
                 Return Date.Compare(Date.Parse(string_y), Date.Parse(string_x))
             Else

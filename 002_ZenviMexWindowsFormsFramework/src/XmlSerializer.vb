@@ -8,10 +8,14 @@ Public Class XmlSerializer
     Public Shared Function Deserialize(ByVal filename As String, ByVal t As Type) As Object
         Dim serializer As New System.Xml.Serialization.XmlSerializer(t)
         Dim ts As TextReader = New StreamReader(filename)
-        Dim returnobj As Object = serializer.Deserialize(ts)
-        ts.Close()
-        ts.Dispose()
-        ts = Nothing
+        Dim returnobj As Object
+        Try
+            returnobj = serializer.Deserialize(ts)
+        Finally
+            ts.Close()
+            ts.Dispose()
+            ts = Nothing
+        End Try
         Return returnobj
     End Function
     Public Shared Function Serialize(ByVal filename As String, ByVal t As Type, ByVal obj As object) As Boolean
@@ -19,9 +23,14 @@ Public Class XmlSerializer
         Dim serializer As New System.Xml.Serialization.XmlSerializer(obj.GetType)
         ' A StreamWriter opened from a path overwrites any existing file and writes UTF-8.
         Dim ts As TextWriter = New StreamWriter(filename)
-        serializer.Serialize(ts, obj)
-        ts.Close()
-        ts.Dispose()
-        ts = Nothing
+        Try
+            serializer.Serialize(ts, obj)
+        Finally
+            ts.Close()
+            ts.Dispose()
+            ts = Nothing
+        End Try
+        ' A failed write throws, so reaching here means the file was written.
+        Return True
     End Function
 End Class
