@@ -157,7 +157,7 @@ Public Class Dial
 
                 Dim x As Double
                 Dim y As Double
-                Dim r1 As Double
+                Dim tickRadius As Double
                 Dim x2 As Double
                 Dim y2 As Double
                 Dim valueAngle As Single
@@ -179,11 +179,11 @@ Public Class Dial
                         ' The Mod test below uses the value itself, not its offset from Minimum.
                         ' Minimum 1 with step 2 visits only odd values and never draws a large
                         ' tick at frequency 10. A LargeTickFrequency of 0 draws no large ticks.
-                        r1 = largeR
+                        tickRadius = largeR
 
                         ' larger ticks
                         If LargeTickFrequency <> 0 AndAlso (curValue Mod LargeTickFrequency) = 0 Then
-                            r1 = largeNumberR
+                            tickRadius = largeNumberR
                             If ShowNumbers Then
                                 'paint number
                                 Dim rnum As Integer = largeNumberR + Font.Height
@@ -203,8 +203,8 @@ Public Class Dial
                         End If
 
 
-                        x2 = p.X - (Sin(angleToPaint / 180.0F * PI) * r1)
-                        y2 = p.Y - (Cos(angleToPaint / 180.0F * PI) * r1)
+                        x2 = p.X - (Sin(angleToPaint / 180.0F * PI) * tickRadius)
+                        y2 = p.Y - (Cos(angleToPaint / 180.0F * PI) * tickRadius)
 
                         g.DrawLine(pen, CInt(x), CInt(y), CInt(x2), CInt(y2))
                         curValue += SmallTickFrequency
@@ -250,7 +250,7 @@ Public Class Dial
         If (dy = 0) Then
             angle = IIf(dx > 0, 90, -90)
         Else
-            Dim a As Double = Atan(CType(dx / dy, Double)) * 180.0 / PI
+            Dim a As Double = Atan(dx / dy) * 180.0 / PI
             ' Atan alone only covers -90..90. For points below the centre, 180 is added or
             ' subtracted to reach -180..180, so a point straight below gives -180.
             If (dy > 0) Then
@@ -261,9 +261,9 @@ Public Class Dial
         End If
 
         'calc relative angle
-        Dim rl As Double = ((TotalAngle / 2.0) - angle)
+        Dim relativeAngle As Double = ((TotalAngle / 2.0) - angle)
         'calc relation value/totalAngle
-        Dim rate As Double = rl / TotalAngle
+        Dim rate As Double = relativeAngle / TotalAngle
         'calc relative value
         If rate <= 0 Then
             ' At TotalAngle 270, straight up gives rate 0.5. Angles in the 90-degree gap at the

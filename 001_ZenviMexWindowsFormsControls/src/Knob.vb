@@ -78,8 +78,7 @@ Public Class Knob
         gPath.AddEllipse((colorCenterX - colorRadius), (colorCenterY - colorRadius), (colorRadius * 2.0!), (colorRadius * 2.0!))
         Dim brush As New PathGradientBrush(gPath)
         brush.CenterColor = Me.DialColor
-        Dim colors As Color() = New Color() {GraphicsUtils.ScaleColor(Me.DialColor, 0.4!)}
-        brush.SurroundColors = colors
+        brush.SurroundColors = New Color() {GraphicsUtils.ScaleColor(Me.DialColor, 0.4!)}
         ' The container restores SmoothingMode after drawing.
         Dim ct As GraphicsContainer = g.BeginContainer
         g.SmoothingMode = SmoothingMode.AntiAlias
@@ -90,7 +89,7 @@ Public Class Knob
             format.Alignment = StringAlignment.Center
             format.LineAlignment = StringAlignment.Center
             Using valueBrush As New SolidBrush(Me.ForeColor)
-                g.DrawString(Me.FormatValue(Me.Value), Me.Font, valueBrush, CType(DialRectangle, RectangleF), format)
+                g.DrawString(Me.FormatValue(Me.Value), Me.Font, valueBrush, DialRectangle, format)
             End Using
             format.Dispose()
         End If
@@ -270,7 +269,7 @@ Public Class Knob
         centerPoint = Me.Center()
 
         'dibujar dial
-        rate = CType((CType((Me.Value - Me.Minimum), Single) / CType((Me.Maximum - Me.Minimum), Single)), Single)
+        rate = CType((Me.Value - Me.Minimum), Single) / CType((Me.Maximum - Me.Minimum), Single)
         ' For example, Value 50 on 0..100 gives rate 0.5, a travel of 135, and the pointer
         ' straight up at TotalAngle 270. Maximum must differ from Minimum for a finite rate.
         angleF = (rate * Me.TotalAngle)
@@ -278,11 +277,11 @@ Public Class Knob
         DrawDial(g, centerPoint, angleF)
 
         'ticks and numers radius
-        Dim rsmall As Integer = (Me.DialRadius + 2)
+        Dim smallR As Integer = (Me.DialRadius + 2)
         ' With the default DialRadius of 30, these radii are 32, 35 and 40.
-        Dim rund As Integer = (rsmall + 3)
+        Dim largeR As Integer = (smallR + 3)
         'larger numbers radius
-        Dim rindeed As Integer = (rund + 5)
+        Dim largeNumberR As Integer = (largeR + 5)
 
 
         Dim curValue As Integer
@@ -298,23 +297,23 @@ Public Class Knob
         If Me.ShowTicks AndAlso Me.SmallTickFrequency > 0 Then
             curValue = Me.Minimum
             Do While (curValue <= Me.Maximum)
-                rate = CType((CType((curValue - Me.Minimum), Single) / CType((Me.Maximum - Me.Minimum), Single)), Single)
+                rate = CType((curValue - Me.Minimum), Single) / CType((Me.Maximum - Me.Minimum), Single)
                 'angulo
                 valueAngle = (rate * Me.TotalAngle)
                 angle = ((Me.TotalAngle / 2.0!) - valueAngle)
                 'calculando la equivalencia punto-angulo
-                x1 = (centerPoint.X - (Sin((angle / 180) * PI) * rsmall))
-                y1 = (centerPoint.Y - (Cos((angle / 180) * PI) * rsmall))
+                x1 = (centerPoint.X - (Sin((angle / 180) * PI) * smallR))
+                y1 = (centerPoint.Y - (Cos((angle / 180) * PI) * smallR))
                 ' The Mod test uses the value, not its offset from Minimum. Minimum 1 with step 2
                 ' never hits a multiple of 10, and a LargeTickFrequency of 0 draws no large ticks.
-                tickRadius = rund
+                tickRadius = largeR
                 'when draw bigger ticks li estara ese valor
                 If Me.LargeTickFrequency <> 0 AndAlso ((curValue Mod Me.LargeTickFrequency) = 0) Then
-                    tickRadius = rindeed
+                    tickRadius = largeNumberR
                     If Me.ShowNumbers Then
                         'numberRadius es el radio que usare para pintar ese numero
                         'toca es un poco mas alto para que salga mas lejos
-                        Dim numberRadius As Integer = (rindeed + Me.Font.Height)
+                        Dim numberRadius As Integer = (largeNumberR + Me.Font.Height)
 
                         Dim VectorXNumber As Double = (centerPoint.X - (Sin((angle / 180) * PI) * numberRadius))
                         Dim VectorYNumber As Double = (centerPoint.Y - (Cos((angle / 180) * PI) * numberRadius))
@@ -338,7 +337,7 @@ Public Class Knob
         End If
         ' Text is centred horizontally, half a font height past the large-tick radius below the
         ' centre.
-        g.DrawString(Me.Text, Me.Font, foreBrush, New Point((centerPoint.X - CInt(g.MeasureString(Me.Text, Me.Font).Width / 2)), CInt(centerPoint.Y + (rindeed + (Me.Font.Height / 2)))))
+        g.DrawString(Me.Text, Me.Font, foreBrush, New Point((centerPoint.X - CInt(g.MeasureString(Me.Text, Me.Font).Width / 2)), CInt(centerPoint.Y + (largeNumberR + (Me.Font.Height / 2)))))
         pen.Dispose()
         foreBrush.Dispose()
 
@@ -359,23 +358,23 @@ Public Class Knob
         Dim centerPoint As Point = Me.Center
         Dim angle As Double
 
-        ' Centre minus point, so a positive NumY means above and a positive NumX means left, as in
+        ' Centre minus point, so a positive dy means above and a positive dx means left, as in
         ' DrawPointer.
-        Dim NumX As Single = (centerPoint.X - p.X)
-        Dim NumY As Single = (centerPoint.Y - p.Y)
+        Dim dx As Single = (centerPoint.X - p.X)
+        Dim dy As Single = (centerPoint.Y - p.Y)
 
-        ' A NumY of 0 would divide by zero. Points level with the centre are exactly 90 degrees
+        ' A dy of 0 would divide by zero. Points level with the centre are exactly 90 degrees
         ' left or right, and the centre itself gives -90.
-        If (NumY = 0.0!) Then
-            angle = IIf((NumX > 0.0!), 90, -90)
+        If (dy = 0.0!) Then
+            angle = IIf((dx > 0.0!), 90, -90)
         Else
-            Dim AtanAngle As Double = ((System.Math.Atan(CType((NumX / NumY), Double)) * 180.0) / PI)
+            Dim AtanAngle As Double = ((System.Math.Atan(dx / dy) * 180.0) / PI)
             ' Atan covers only -90..90. Points below the centre are shifted by 180, so straight
             ' below gives -180.
-            If (NumY > 0.0!) Then
+            If (dy > 0.0!) Then
                 angle = AtanAngle
             Else
-                angle = IIf((NumX > 0.0!), (AtanAngle + 180), (AtanAngle - 180))
+                angle = IIf((dx > 0.0!), (AtanAngle + 180), (AtanAngle - 180))
             End If
         End If
         Dim relativeAngle As Double = (((Me.TotalAngle / 2)) - angle)

@@ -41,8 +41,8 @@ Public Class Meter
             Dim r As Rectangle = WorkRectangle
             ' Choose the largest radius whose upper half-circle fits: half the width, unless
             ' the height is smaller. A 160 x 90 area gives 80; a 160 x 60 area gives 60.
-            If r.Height >= CDbl(r.Width / 2.0) Then
-                Return CInt(Math.Round(CDbl(r.Width / 2.0)))
+            If r.Height >= r.Width / 2.0 Then
+                Return CInt(Math.Round(r.Width / 2.0))
             Else
                 Return r.Height
             End If
@@ -56,8 +56,8 @@ Public Class Meter
         Dim a As Single = TotalAngle / 2.0F - angle
         ' Subtracting both terms moves left for a positive offset and upward, since screen Y
         ' grows downward.
-        Dim x As Double = CDbl(p.X - Math.Sin(a / 180.0F * Math.PI) * rad)
-        Dim y As Double = CDbl(p.Y - Math.Cos(a / 180.0F * Math.PI) * rad)
+        Dim x As Double = p.X - Math.Sin(a / 180.0F * Math.PI) * rad
+        Dim y As Double = p.Y - Math.Cos(a / 180.0F * Math.PI) * rad
         Dim p1 As Point = New Point(CInt(Math.Round(x)), CInt(Math.Round(y)))
         Using pen As New Pen(PointerColor)
             g.DrawLine(pen, p, p1)
@@ -256,9 +256,9 @@ Public Class Meter
 
         DrawPointer(g, meterCenter, angle, rad * 0.8F)
 
-        Dim r0 As Integer = CInt(rad * 0.7F)
-        Dim r1 As Integer = r0 + 3
-        Dim r2 As Integer = r1 + 6
+        Dim smallR As Integer = CInt(rad * 0.7F)
+        Dim largeR As Integer = smallR + 3
+        Dim largeNumberR As Integer = largeR + 6
 
         'draw scale
         Dim i As Integer
@@ -269,20 +269,20 @@ Public Class Meter
             percentage = CSng(i - Me.Minimum) / (Me.Maximum - Me.Minimum)
             Dim fangle As Single = percentage * TotalAngle
             Dim a As Single = TotalAngle / 2.0F - fangle
-            Dim x0 As Double = meterCenter.X - Math.Sin(a / 180.0F * Math.PI) * r0
-            Dim y0 As Double = meterCenter.Y - Math.Cos(a / 180.0F * Math.PI) * r0
-            Dim r3 As Double = r1
+            Dim x0 As Double = meterCenter.X - Math.Sin(a / 180.0F * Math.PI) * smallR
+            Dim y0 As Double = meterCenter.Y - Math.Cos(a / 180.0F * Math.PI) * smallR
+            Dim tickRadius As Double = largeR
             ' Long ticks fall on multiples of LargeTickFrequency counted from zero, not from
             ' Minimum. With Minimum 3 and step 5 no tick value is a multiple of 20, so none is
             ' long. A zero LargeTickFrequency or NumberFrequency draws no long ticks or numbers.
-            If Me.LargeTickFrequency <> 0 AndAlso (i Mod Me.LargeTickFrequency) = 0 Then r3 = r2
+            If Me.LargeTickFrequency <> 0 AndAlso (i Mod Me.LargeTickFrequency) = 0 Then tickRadius = largeNumberR
             If Me.ShowNumbers AndAlso Me.NumberFrequency <> 0 AndAlso (i Mod Me.NumberFrequency) = 0 Then
                 'check if we are on the NumberFrequency tick
-                Dim r4 As Integer = r2 + Me.Font.Height
+                Dim numberRadius As Integer = largeNumberR + Me.Font.Height
                 ' Numbers sit one font height beyond the long ticks and are centered on that
                 ' point by their measured size.
-                Dim x2 As Double = meterCenter.X - Math.Sin(a / 180.0F * Math.PI) * r4
-                Dim y2 As Double = meterCenter.Y - Math.Cos(a / 180.0F * Math.PI) * r4
+                Dim x2 As Double = meterCenter.X - Math.Sin(a / 180.0F * Math.PI) * numberRadius
+                Dim y2 As Double = meterCenter.Y - Math.Cos(a / 180.0F * Math.PI) * numberRadius
                 Dim s As String = Me.FormatValue(i)
                 Dim sz As SizeF = g.MeasureString(s, Me.Font)
                 x2 -= sz.Width / 2.0!
@@ -291,8 +291,8 @@ Public Class Meter
                 g.DrawString(s, Me.Font, b, New Point(CInt(Math.Round(x2)), CInt(Math.Round(y2))))
 
             End If
-            Dim x1 As Double = meterCenter.X - Math.Sin(a / 180.0F * Math.PI) * r3
-            Dim y1 As Double = meterCenter.Y - Math.Cos(a / 180.0F * Math.PI) * r3
+            Dim x1 As Double = meterCenter.X - Math.Sin(a / 180.0F * Math.PI) * tickRadius
+            Dim y1 As Double = meterCenter.Y - Math.Cos(a / 180.0F * Math.PI) * tickRadius
             Dim P0 As New PointF(CSng(x0), CSng(y0))
             Dim P1 As New PointF(CSng(x1), CSng(y1))
 
@@ -306,7 +306,7 @@ Public Class Meter
             'draw bottom caption
             g.DrawString(Me.Text, Me.Font, b, _
                 New Point(meterCenter.X - CInt(g.MeasureString(Me.Text, Me.Font).Width / 2.0F), _
-                CInt(meterCenter.Y + r2 + Me.Font.Height / 2)))
+                CInt(meterCenter.Y + largeNumberR + Me.Font.Height / 2)))
         Next
         normalPen.Dispose()
         dangerPen.Dispose()
