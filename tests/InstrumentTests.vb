@@ -165,7 +165,7 @@ Public Class InstrumentPaintTests
 End Class
 
 Public Class LedSignTests
-    Private Shared ReadOnly Direction As FieldInfo = GetType(LedSign).GetField("_TextDirection", BindingFlags.Instance Or BindingFlags.NonPublic)
+    Private Shared ReadOnly Offset As FieldInfo = GetType(LedSign).GetField("_TextOffset", BindingFlags.Instance Or BindingFlags.NonPublic)
 
     Private Shared Function LitLeds(ByVal sign As LedSign) As String
         Dim lit As New Text.StringBuilder()
@@ -207,11 +207,11 @@ Public Class LedSignTests
             Using sign As New LedSign() With {.Text = "I", .Size = New Size(60, 30), .ScrollStyle = style, .ScrollText = True}
                 Paint(sign).Dispose()
                 Dim steps As New List(Of Integer)
-                Dim previous As Integer = CInt(Direction.GetValue(sign))
+                Dim previous As Integer = CInt(Offset.GetValue(sign))
                 For i As Integer = 1 To 100
                     GetType(LedSign).GetMethod("DoScroll", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(sign, Nothing)
-                    steps.Add(CInt(Direction.GetValue(sign)) - previous)
-                    previous = CInt(Direction.GetValue(sign))
+                    steps.Add(CInt(Offset.GetValue(sign)) - previous)
+                    previous = CInt(Offset.GetValue(sign))
                 Next
                 Select Case style
                     Case TextScrollStyle.RightToLeft

@@ -23,7 +23,7 @@ Public Class LedSign
     ''' next paint re-initialises it.
     ''' </summary>
     Private _TextLength As Integer = 0
-    Private _TextDirection As Integer = 0
+    Private _TextOffset As Integer = 0
     Private _TextMove As Integer = 0
     Private _ScrollInterval As Integer = 100
     Private _ScrollStyle As TextScrollStyle = TextScrollStyle.RightToLeft
@@ -57,18 +57,18 @@ Public Class LedSign
     End Sub
 
     Private Sub DoScroll()
-        _TextDirection = _TextDirection + _TextMove
+        _TextOffset = _TextOffset + _TextMove
         Invalidate()
 
         ' True once the text has left the grid: either it lies wholly left of column zero, or
         ' it starts past the last column (width / 3, one column per 3-pixel LED cell).
         ' Invalidate only queues a paint, so the reset below is what gets drawn.
-        If (_TextDirection < -_TextLength - 1) OrElse (_TextDirection > 1 + WorkRectangle.Width / 3) Then
+        If (_TextOffset < -_TextLength - 1) OrElse (_TextOffset > 1 + WorkRectangle.Width / 3) Then
             Select Case ScrollStyle
                 Case TextScrollStyle.RightToLeft
-                    _TextDirection = CInt(WorkRectangle.Width / 3)
+                    _TextOffset = CInt(WorkRectangle.Width / 3)
                 Case TextScrollStyle.LeftToRight
-                    _TextDirection = -_TextLength
+                    _TextOffset = -_TextLength
                 Case TextScrollStyle.Reverse
                     ' Reverse flips direction at either end. The offset is already out of
                     ' range and walks back in on the next ticks.
@@ -85,15 +85,15 @@ Public Class LedSign
         Select Case ScrollStyle
             Case TextScrollStyle.RightToLeft
                 ' Starts at the right edge of the grid and moves left.
-                _TextDirection = CInt(WorkRectangle.Width / 3)
+                _TextOffset = CInt(WorkRectangle.Width / 3)
                 _TextMove = -1
             Case TextScrollStyle.LeftToRight
                 ' Starts just wholly off the left edge and moves right.
-                _TextDirection = -_TextLength
+                _TextOffset = -_TextLength
                 _TextMove = 1
             Case TextScrollStyle.Reverse
                 ' Starts like RightToLeft; DoScroll turns it at each end.
-                _TextDirection = CInt(WorkRectangle.Width / 3)
+                _TextOffset = CInt(WorkRectangle.Width / 3)
                 _TextMove = -1
             ' Other values leave the step unchanged.
             Case Else
@@ -104,7 +104,7 @@ Public Class LedSign
         ' A zero length is the flag Draw uses to call InitScroll on the next paint while
         ' scrolling.
         _TextLength = 0
-        _TextDirection = 0
+        _TextOffset = 0
     End Sub
 
     Private Sub timer_Tick(sender As Object, e As EventArgs) Handles timer.Tick
@@ -270,7 +270,7 @@ Public Class LedSign
 
         textG.FillRectangle(Brushes.Black, 0, 0, columns, rows)
 
-        textG.DrawString(Me.Text, Me.Font, Brushes.White, 1 + _TextDirection, 1)
+        textG.DrawString(Me.Text, Me.Font, Brushes.White, 1 + _TextOffset, 1)
 
         Dim lightBrush, darkBrush As Brush
 
