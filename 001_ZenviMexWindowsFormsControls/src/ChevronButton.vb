@@ -20,7 +20,7 @@ Public Class ChevronButton
     Public Sub New()
         InitializeComponent()
         'set layout
-        Image = My.Resources.Resources.ChevronMore
+        Image = My.Resources.ChevronMore
         SetImage()
     End Sub
 

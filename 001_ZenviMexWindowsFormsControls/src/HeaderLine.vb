@@ -28,20 +28,16 @@ Public Class HeaderLine
                                   VisualStyles.PushButtonState.Default), TextFormatFlags.VerticalCenter)
         End If
 
-        Dim renderedTextSize As New SizeF(0, 0)
         ' The line starts 3 pixels past this GDI+ measurement, while the text itself is drawn with
         ' TextRenderer.
-        renderedTextSize = e.Graphics.MeasureString(Text, _
+        Dim renderedTextSize As SizeF = e.Graphics.MeasureString(Text, _
         Font, New PointF(1, 1), StringFormat.GenericDefault)
 
-        Dim gradPen As New Pen(LineColor, 1)
-        Try
+        Using linePen As New Pen(LineColor, 1)
             Dim left As Integer = CInt(renderedTextSize.Width + 3)
-            e.Graphics.DrawLine(gradPen, left, CInt(ClientRectangle.Height / 2), _
+            e.Graphics.DrawLine(linePen, left, CInt(ClientRectangle.Height / 2), _
             ClientRectangle.Width, CInt(ClientRectangle.Height / 2))
-        Finally
-            If gradPen IsNot Nothing Then CType(gradPen, IDisposable).Dispose()
-        End Try
+        End Using
     End Sub
 
     <DefaultValue(GetType(Boolean), "False")> _

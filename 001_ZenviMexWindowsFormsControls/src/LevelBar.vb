@@ -420,7 +420,7 @@ Public Class LevelBar
 
                     ' Converted to top-down coordinates: i=0 with LedHeight 3 gives Y = Bottom
                     ' - 3 and height 3.
-                    Dim led As New Rectangle(work.Left, work.Bottom - ledBottom, work.Width, ledBottom - i + 0)
+                    Dim led As New Rectangle(work.Left, work.Bottom - ledBottom, work.Width, ledBottom - i)
                     g.FillRectangle(useBrush, led)
                     i += LedHeight + 1
                 End While
@@ -447,7 +447,7 @@ Public Class LevelBar
                         useBrush = activeBrush
                     End If
 
-                    Dim led As New Rectangle(work.Right - ledRight, work.Top, ledRight - i + 0, work.Height)
+                    Dim led As New Rectangle(work.Right - ledRight, work.Top, ledRight - i, work.Height)
                     g.FillRectangle(useBrush, led)
                     i += LedHeight + 1
                 End While

@@ -32,10 +32,6 @@ Public Class VistaButton
     End Property
     Private _TextAlign As ContentAlignment = Drawing.ContentAlignment.MiddleCenter
 
-    Shared Sub New()
-
-    End Sub
-
     Sub New()
         Me.SetStyle(ControlStyles.DoubleBuffer, True)
         Me.SetStyle(ControlStyles.AllPaintingInWmPaint, False)

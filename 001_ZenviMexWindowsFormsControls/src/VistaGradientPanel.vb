@@ -319,7 +319,7 @@ Partial Public Class VistaGradientPanel
                 e.Graphics.FillRectangle(gBrush, r)
             End Using
         Else 'Windows 7 style button
-            Using t_brush As New Drawing2D.LinearGradientBrush(r, _Color1, _Color2, _Orientation)
+            Using gBrush As New Drawing2D.LinearGradientBrush(r, _Color1, _Color2, _Orientation)
                 ' Factors give the share of Color2 at each position. Repeating position 0.35 makes
                 ' a hard step from half to full Color2, which then eases back to 60% at the end.
                 ' GDI+ requires the first position to be 0 and the last to be 1.
@@ -336,18 +336,18 @@ Partial Public Class VistaGradientPanel
                 blend.Positions(3) = 1.0F
                 blend.Factors(3) = 0.6F
 
-                t_brush.Blend = blend
+                gBrush.Blend = blend
 
-                e.Graphics.FillRectangle(t_brush, r)
+                e.Graphics.FillRectangle(gBrush, r)
             End Using
         End If
         If _Text <> "" Then
             'Set text with transparent alpha
-            Dim textColor As Color = Color.FromArgb(_TextColorAlpha, CInt(_ForeColor.R), CInt(_ForeColor.G), CInt(_ForeColor.B))
-            Using t_brush As New SolidBrush(textColor)
+            Dim textColor As Color = Color.FromArgb(_TextColorAlpha, _ForeColor.R, _ForeColor.G, _ForeColor.B)
+            Using textBrush As New SolidBrush(textColor)
                 'Vertically center text
                 Dim textCenter As Integer = CInt(Me.ClientRectangle.Height / 2 - Me.Font.GetHeight(e.Graphics) / 2)
-                e.Graphics.DrawString(_Text, Me.Font, t_brush, _TextLeftOffset, textCenter)
+                e.Graphics.DrawString(_Text, Me.Font, textBrush, _TextLeftOffset, textCenter)
             End Using
         End If
         ' The image is drawn last, on top of the gradient and the text.

@@ -4,9 +4,6 @@ Imports System.ComponentModel
 Public Class VistaHeadlineLabel
     Inherits Label
 
-    Shared Sub New()
-
-    End Sub
     Sub New()
         ' Dividing the size in points by 0.75 enlarges the inherited font by a third; 9 pt becomes
         ' 12 pt.
