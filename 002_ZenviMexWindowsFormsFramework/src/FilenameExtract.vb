@@ -49,8 +49,7 @@ Public Class FilenameExtract
   ''' The file must exist because its length and creation time are read from it.
   ''' </summary>
   Private Sub ParseFilename(ByVal sourceFile As String)
-    Dim ext As String = System.IO.Path.GetExtension(sourceFile).ToLower(System.Globalization.CultureInfo.InvariantCulture)
-    Dim newartist As String = System.IO.Path.GetFileNameWithoutExtension(System.IO.Path.GetFileName(sourceFile)).Replace("_", " ")
+    Dim baseName As String = System.IO.Path.GetFileNameWithoutExtension(System.IO.Path.GetFileName(sourceFile)).Replace("_", " ")
     Dim titleText As String = ""
     Dim f As FileInfo
     
@@ -72,12 +71,12 @@ Public Class FilenameExtract
         
         ' If the name contains no space, disc number, artist and title stay empty, while length,
         ' path and date are still filled in.
-        If newartist.IndexOf(" ") > -1 Then
+        If baseName.IndexOf(" ") > -1 Then
             If _UseDiscNo Then
-                _DiscNo = newartist.Substring(0, newartist.IndexOf(" ")).Trim.ToUpper(System.Globalization.CultureInfo.CurrentCulture)
-                titleText = newartist.Substring(newartist.IndexOf(" ")).Trim
+                _DiscNo = baseName.Substring(0, baseName.IndexOf(" ")).Trim.ToUpper(System.Globalization.CultureInfo.CurrentCulture)
+                titleText = baseName.Substring(baseName.IndexOf(" ")).Trim
             Else
-                titleText = newartist.Trim
+                titleText = baseName.Trim
             End If
             If titleText.StartsWith("- ") Then
                 titleText = titleText.Substring(2)

@@ -15,8 +15,7 @@ Public Class Logging
     ''' from a file name appends to an existing file.
     ''' </summary>
     Public Shared Sub Write(ByVal message As String, ByVal et As System.Diagnostics.EventLogEntryType)
-        Dim filename As String = ""
-        filename = Path.Combine(My.Computer.FileSystem.SpecialDirectories.AllUsersApplicationData, et.ToString & "Log.txt")
+        Dim filename As String = Path.Combine(My.Computer.FileSystem.SpecialDirectories.AllUsersApplicationData, et.ToString & "Log.txt")
         Using tw As New Diagnostics.TextWriterTraceListener(filename)
             ' No line break is added, so consecutive Write calls end up on the same line.
             tw.Write(message)
@@ -39,8 +38,7 @@ Public Class Logging
         WriteLine(message, System.Diagnostics.EventLogEntryType.Information)
     End Sub
     Public Shared Sub WriteLine(ByVal message As String, ByVal et As System.Diagnostics.EventLogEntryType)
-        Dim filename As String = ""
-        filename = Path.Combine(My.Computer.FileSystem.SpecialDirectories.AllUsersApplicationData, et.ToString & "Log.txt")
+        Dim filename As String = Path.Combine(My.Computer.FileSystem.SpecialDirectories.AllUsersApplicationData, et.ToString & "Log.txt")
         Using tw As New Diagnostics.TextWriterTraceListener(filename)
             tw.WriteLine(message)
             tw.Flush()
@@ -59,8 +57,6 @@ Public Class Logging
     ''' Returns the same path that Write and WriteLine use for this entry type.
     ''' </summary>
     Public Shared Function GetLogFilename(ByVal et As System.Diagnostics.EventLogEntryType) As String
-        Dim filename as String = ""
-        filename = Path.Combine(My.Computer.FileSystem.SpecialDirectories.AllUsersApplicationData, et.ToString & "Log.txt")
-        Return filename
+        Return Path.Combine(My.Computer.FileSystem.SpecialDirectories.AllUsersApplicationData, et.ToString & "Log.txt")
     End Function
 End Class
